@@ -91,7 +91,7 @@ Public Class i68BevelBox
 	''' </summary>
 	''' <remarks>Init Standard Controll</remarks>
 	Private Sub SetDefaultControlStyles()
-		Me.SetStyle(ControlStyles.DoubleBuffer, True)
+		Me.SetStyle(ControlStyles.DoubleBuffer, False) ' A double buffer would cover what OnPaintBackground draws through the window handle
 		Me.SetStyle(ControlStyles.AllPaintingInWmPaint, False)
 		' ResizeRedraw repaints the whole control on resize, so the border follows the new
 		' edges.

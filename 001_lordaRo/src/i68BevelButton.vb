@@ -278,7 +278,7 @@ Public Class i68BevelButton
 #Region "Costruttori, Draw, Painting"
 
 	Private Sub SetDefaultControlStyles()
-		Me.SetStyle(ControlStyles.DoubleBuffer, True)
+		Me.SetStyle(ControlStyles.DoubleBuffer, False) ' A double buffer would cover what OnPaintBackground draws through the window handle
 		Me.SetStyle(ControlStyles.AllPaintingInWmPaint, False)
 		Me.SetStyle(ControlStyles.ResizeRedraw, True)
 		Me.SetStyle(ControlStyles.UserPaint, True)

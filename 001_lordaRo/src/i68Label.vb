@@ -70,6 +70,8 @@ Public Class i68Label
         End Get
         Set(ByVal value As ContentAlignment)
             _TextAlign = value
+            ' Mono's Label constructor sets TextAlign before the field initialisers have run.
+            If _TextAlignFormat Is Nothing Then _TextAlignFormat = New StringFormat
             Select Case _TextAlign
                 Case ContentAlignment.TopLeft
                     _TextAlignFormat.Alignment = StringAlignment.Near

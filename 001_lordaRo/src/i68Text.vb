@@ -39,9 +39,9 @@ Public Class i68Text
 
     Protected Sub KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
         If e.Control = True Then
-            ' Key values 67, 86, 88 and 90 are Keys.C, V, X and Z, so only Ctrl+C, Ctrl+V, Ctrl+X
-            ' and Ctrl+Z act here.
-            Select Case e.KeyValue
+            ' Key codes 67, 86, 88 and 90 are Keys.C, V, X and Z, so only Ctrl+C, Ctrl+V, Ctrl+X
+            ' and Ctrl+Z act here. Under Mono KeyValue carries the modifier bits too, KeyCode does not.
+            Select Case e.KeyCode
                 Case 67
                     If sender.SelectionLength > 0 Then CType(sender, i68Text).Copy()
                 Case 86

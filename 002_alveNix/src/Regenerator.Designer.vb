@@ -262,7 +262,8 @@ Partial Class Regenerator
         'btnFlag
         '
         Me.btnFlag.BackgroundImage = CType(resources.GetObject("btnFlag.BackgroundImage"), System.Drawing.Image)
-        Me.btnFlag.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
+        ' Mono draws no button at all with a stretched background image; the flags are made at the button's size.
+        Me.btnFlag.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Tile
         Me.btnFlag.ContextMenuStrip = Me.mnuDestro
         Me.btnFlag.FlatAppearance.BorderSize = 0
         Me.btnFlag.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(0, Byte), Integer))

@@ -328,10 +328,10 @@ Public Class Regenerator
         ' The button shows the flag of the language a click will switch to, not the current one.
         If snIsInternationalMode = True Then
             ' Image.FromFile throws if the file is missing from PrgData.
-            Dim imgFlag As Image = Image.FromFile(Application.StartupPath & "\PrgData\i68FRita.jpg")
+            Dim imgFlag As Image = Image.FromFile(IO.Path.Combine(Application.StartupPath, "PrgData", "i68FRita.jpg"))
             btnFlag.BackgroundImage = imgFlag
         Else
-            Dim imgFlag As Image = Image.FromFile(Application.StartupPath & "\PrgData\i68FRint.jpg")
+            Dim imgFlag As Image = Image.FromFile(IO.Path.Combine(Application.StartupPath, "PrgData", "i68FRint.jpg"))
             btnFlag.BackgroundImage = imgFlag
         End If
 
@@ -926,7 +926,7 @@ Public Class Regenerator
         'La procedura è statica proprio perchè ogni thread creato(in Windows form) è individualmente
         'responsabile dell'intercettazione delle proprie eccezzioni. Non è possibile intercettare eccezioni
         'lanciate in un thread diverso da quello principale.
-        Dim ErrDetail As New i68MsgBox(DialogStyle.Error, "Unhandled exception detected.", e.Exception.Message)
+        Dim ErrDetail As New i68MsgBox(DialogStyle.BlockingError, "Unhandled exception detected.", e.Exception.Message)
         ErrDetail.ShowDialog()
         Application.Exit()
     End Sub
@@ -959,24 +959,24 @@ Public Class Regenerator
             Case 0 To 29 'Programs messages
                 Select Case MsgCode
                     Case 0
-                        DlgStd = DialogStyle.Error
+                        DlgStd = DialogStyle.BlockingError
                         MsgHead = "Unsupported SO"
                         MsgBody = "Your OS is not supported:"
                         MsgBody = MsgBody & vbCrLf & "application can't run."
                     Case 1
-                        DlgStd = DialogStyle.YesNo
+                        DlgStd = DialogStyle.QuestionYN
                         MsgHead = "Unsupported SO"
                         MsgBody = "Application can run, but has not been"
                         MsgBody = MsgBody & vbCrLf & "tested and operations may fail."
                         MsgBody = MsgBody & vbCrLf & "Do you want to continue?"
                     Case 2
-                        DlgStd = DialogStyle.Error
+                        DlgStd = DialogStyle.BlockingError
                         MsgHead = "EASport Fifa main files not found."
                         MsgBody = "Any version of the game appears"
                         MsgBody = MsgBody & vbCrLf & "to be installed on this system:"
                         MsgBody = MsgBody & vbCrLf & "application can't run."
                     Case 3
-                        DlgStd = DialogStyle.Error
+                        DlgStd = DialogStyle.BlockingError
                         MsgHead = "Unsupported Game Version"
                         MsgBody = "Sorry, but this application support only"
                         MsgBody = MsgBody & vbCrLf & "FIFA11 NG game versions (demo too)!"
@@ -988,49 +988,49 @@ Public Class Regenerator
                         MsgBody = MsgBody & vbCrLf & "on this system, you have to search"
                         MsgBody = MsgBody & vbCrLf & "main folder manually!"
                     Case 5
-                        DlgStd = DialogStyle.Question
+                        DlgStd = DialogStyle.Information
                         MsgHead = "Exe file not found in the given path."
                         MsgBody = "If the game is actually installed"
                         MsgBody = MsgBody & vbCrLf & "on this system, you have to search"
                         MsgBody = MsgBody & vbCrLf & "main folder again!"
                     Case 10
-                        DlgStd = DialogStyle.YesNo
+                        DlgStd = DialogStyle.QuestionYN
                         MsgHead = "Exit command received."
                         MsgBody = "ESC or END key was pressed:"
                         MsgBody = MsgBody & vbCrLf & "do you really want to quit application?"
                     Case 11
-                        DlgStd = DialogStyle.YesNo
+                        DlgStd = DialogStyle.QuestionYN
                         MsgHead = "Exit command received."
                         MsgBody = "ESC or END key was pressed:"
                         MsgBody = MsgBody & vbCrLf & "do you really want to abort operation?"
                     Case 12
-                        DlgStd = DialogStyle.YesNo
+                        DlgStd = DialogStyle.QuestionYN
                         MsgHead = "Error loading application."
                         MsgBody = "Configuration file missing or corrupted:"
                         MsgBody = MsgBody & vbCrLf & "do you want to continue?"
 
 
                     Case 13
-                        DlgStd = DialogStyle.YesCancelNo
+                        DlgStd = DialogStyle.QuestionYNC
                         MsgHead = "Quit command received."
                         MsgBody = "Job was not completed yet:"
                         MsgBody = MsgBody & vbCrLf & "do you really want to exit program?"
 
                     Case 14
-                        DlgStd = DialogStyle.Question
+                        DlgStd = DialogStyle.Information
                         MsgHead = "Error removing working path."
                         MsgBody = "Working folder seems to be occuped "
                         MsgBody = MsgBody & vbCrLf & "by another task. Delete manually or"
                         MsgBody = MsgBody & vbCrLf & "close open windows before running. "
 
                     Case 18
-                        DlgStd = DialogStyle.YesCancelNo
+                        DlgStd = DialogStyle.QuestionYNC
                         MsgHead = "Unsaved data changes."
                         MsgBody = "Exiting application now,"
                         MsgBody = MsgBody & vbCrLf & "you'll lose your work:"
                         MsgBody = MsgBody & vbCrLf & "do you want to save changes?"
                     Case 19
-                        DlgStd = DialogStyle.Question
+                        DlgStd = DialogStyle.Information
                         MsgHead = "Background operation detected."
                         MsgBody = "You can't close application"
                         MsgBody = MsgBody & vbCrLf & "until the process is terminated!"
@@ -1039,68 +1039,68 @@ Public Class Regenerator
             Case 40 To 59
                 Select Case MsgCode - 40
                     Case 0
-                        DlgStd = DialogStyle.FatalYesNo
+                        DlgStd = DialogStyle.ExceptionYNC
                         MsgHead = "Backup directory already present."
                         MsgBody = "Operation will overwrite all existing bakfiles:"
                         MsgBody = MsgBody & vbCrLf & "press NO button to skip, CANC to abort."
                         MsgBody = MsgBody & vbCrLf & "Continuing with the backup procedure?"
                     Case 1
-                        DlgStd = DialogStyle.YesCancelNo
+                        DlgStd = DialogStyle.QuestionYNC
                         MsgHead = "Restore command received."
                         MsgBody = "Operation will overwrite your current files:"
                         MsgBody = MsgBody & vbCrLf & "with the application backup copy."
                         MsgBody = MsgBody & vbCrLf & "Continuing with the restore procedure?"
                     Case 2
-                        DlgStd = DialogStyle.Warning
+                        DlgStd = DialogStyle.Alert
                         MsgHead = "Backup directory not found."
                         MsgBody = "If you have already used application without skipping"
                         MsgBody = MsgBody & vbCrLf & "backup operations, check if you have not "
                         MsgBody = MsgBody & vbCrLf & "deleted or moved. Can't perform command."
                     Case 3
-                        DlgStd = DialogStyle.YesCancelNo
+                        DlgStd = DialogStyle.QuestionYNC
                         MsgHead = "Regeneration procedure requested."
                         MsgBody = "Operation will rebuild all your BH files"
                         MsgBody = MsgBody & vbCrLf & "fixing game from patching errors and"
                         MsgBody = MsgBody & vbCrLf & "avoiding most of the crashes, continue?"
                     Case 4
-                        DlgStd = DialogStyle.Warning
+                        DlgStd = DialogStyle.Alert
                         MsgHead = InfoString & " not found."
                         MsgBody = "Application was unable to find requested file:"
                         MsgBody = MsgBody & vbCrLf & "you must restore correct .big files set, first."
                         MsgBody = MsgBody & vbCrLf & "Can't apply patch!"
                     Case 5
-                        DlgStd = DialogStyle.Warning
+                        DlgStd = DialogStyle.Alert
                         MsgHead = "Error detected searching in your .big files"
                         MsgBody = "Application was unable to complete work:"
                         MsgBody = MsgBody & vbCrLf & "you must restore correct data set, first."
                         MsgBody = MsgBody & vbCrLf & "Can't apply patch!"
                     Case 6
-                        DlgStd = DialogStyle.Warning
+                        DlgStd = DialogStyle.Alert
                         MsgHead = "Error detected copying " & InfoString
                         MsgBody = "Application was unable to complete work:"
                         MsgBody = MsgBody & vbCrLf & "could be an error occurred extracting files."
                         MsgBody = MsgBody & vbCrLf & "Try to restore correct .big files first."
                     Case 7
-                        DlgStd = DialogStyle.Question
+                        DlgStd = DialogStyle.Information
                         MsgHead = "Error detected restoring " & InfoString & "."
                         MsgBody = "If you have already run application"
                         MsgBody = MsgBody & vbCrLf & "without skipping backup operations, check"
                         MsgBody = MsgBody & vbCrLf & "if you have not deleted or moved this file."
                     Case 8
-                        DlgStd = DialogStyle.Warning
+                        DlgStd = DialogStyle.Alert
                         MsgHead = "Error occured re-importing files."
                         MsgBody = "Application was unable to complete work:"
                         MsgBody = MsgBody & vbCrLf & "If you experiment problems playing the game"
                         MsgBody = MsgBody & vbCrLf & "you must supply a correct .big files set."
                         MsgBody = MsgBody & vbCrLf & "After, retry to run restore procedure."
                     Case 9
-                        DlgStd = DialogStyle.Warning
+                        DlgStd = DialogStyle.Alert
                         MsgHead = "Error importing " & InfoString & "."
                         MsgBody = "Application was unable to complete work."
                         MsgBody = MsgBody & vbCrLf & "Run restore command, regenerate BH files"
                         MsgBody = MsgBody & vbCrLf & "and then try to execute program again. "
                     Case 10
-                        DlgStd = DialogStyle.Warning
+                        DlgStd = DialogStyle.Alert
                         MsgHead = "Error creating new .big file."
                         MsgBody = "A problem occured during I/O operation:"
                         MsgBody = MsgBody & vbCrLf & "run restore command, regenerate BH files"
@@ -1108,19 +1108,19 @@ Public Class Regenerator
 
 
                     Case 12
-                        DlgStd = DialogStyle.Warning
+                        DlgStd = DialogStyle.Alert
                         MsgHead = "Error accessing data."
                         MsgBody = "A problem occured during I/O operation:"
                         MsgBody = MsgBody & vbCrLf & "could be a generic write-protection error."
                         MsgBody = MsgBody & vbCrLf & "Verify that the destination directory/files wasn't read only."
                     Case 13
-                        DlgStd = DialogStyle.Warning
+                        DlgStd = DialogStyle.Alert
                         MsgHead = "Write test failed."
                         MsgBody = "Fifa main path appears to be read-only."
                         MsgBody = MsgBody & vbCrLf & "Check file's attributes and make all writable"
                         MsgBody = MsgBody & vbCrLf & "or application shall not apply any changes."
                     Case 14
-                        DlgStd = DialogStyle.Warning
+                        DlgStd = DialogStyle.Alert
                         MsgHead = "Write test failed."
                         MsgBody = "Fifa main files appear to be read-only."
                         MsgBody = MsgBody & vbCrLf & "Check file's attributes and make all writable"
@@ -1129,36 +1129,36 @@ Public Class Regenerator
             Case 70 To 79
                 Select Case MsgCode - 70
                     Case 0
-                        DlgStd = DialogStyle.Question
+                        DlgStd = DialogStyle.Information
                         MsgHead = "Error loading data."
                         MsgBody = "The file you tried to open"
                         MsgBody = MsgBody & vbCrLf & "seems to be corrupted or incompatible."
                         MsgBody = MsgBody & vbCrLf & "Can't perform operation."
                     Case 1
-                        DlgStd = DialogStyle.Question
+                        DlgStd = DialogStyle.Information
                         MsgHead = "Error loading data."
                         MsgBody = "The database you tried to open"
                         MsgBody = MsgBody & vbCrLf & "seems to be corrupted or incompatible."
                         MsgBody = MsgBody & vbCrLf & "Can't perform operation."
                     Case 2
-                        DlgStd = DialogStyle.Warning
+                        DlgStd = DialogStyle.Alert
                         MsgHead = "Error saving data."
                         MsgBody = "An unmanaged error occured:"
                         MsgBody = MsgBody & vbCrLf & "could be a generic violation of data integrity."
                         MsgBody = MsgBody & vbCrLf & "Verify your changes and retry, data was unsaved."
                     Case 3
-                        DlgStd = DialogStyle.Warning
+                        DlgStd = DialogStyle.Alert
                         MsgHead = "Error saving data."
                         MsgBody = "A problem occured during operation:"
                         MsgBody = MsgBody & vbCrLf & "could be a generic output error."
                         MsgBody = MsgBody & vbCrLf & "Verify that the destination file wasn't read only or still open."
                     Case 4
-                        DlgStd = DialogStyle.YesCancelNo
+                        DlgStd = DialogStyle.QuestionYNC
                         MsgHead = "Restore DB command received."
                         MsgBody = "Your current db will be overwritten"
                         MsgBody = MsgBody & vbCrLf & "with the AgeTrasformer backup copy, continue?"
                     Case 5
-                        DlgStd = DialogStyle.Warning
+                        DlgStd = DialogStyle.Alert
                         MsgHead = "Backup file not found."
                         MsgBody = "If you have already used AgeTrasformer"
                         MsgBody = MsgBody & vbCrLf & "check if you have not deleted or moved"

@@ -1,0 +1,202 @@
+Imports System.Linq
+Imports System.Reflection
+Imports lordaRo
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' The library's controls and dialogs, driven through their protected event methods.
+''' </summary>
+Public Class LordaRoTests
+
+    Friend Shared Function Field(ByVal target As Object, ByVal name As String) As Object
+        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
+    End Function
+
+    Friend Shared Function Run(ByVal target As Object, ByVal name As String, ParamArray args As Object()) As Object
+        Return target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).Invoke(target, args)
+    End Function
+
+    Private Shared Function Captions(ByVal box As i68MsgBox) As String
+        Return String.Join(",", box.Controls.OfType(Of i68BevelButton)().Select(Function(b) b.Caption))
+    End Function
+
+    <Theory>
+    <InlineData(i68MsgBox.DialogStyle.Information, "Ok", 0, 65, 170, 95)>
+    <InlineData(i68MsgBox.DialogStyle.Alert, "Ok", 0, 225, 155, 60)>
+    <InlineData(i68MsgBox.DialogStyle.BlockingError, "Ok", 0, 215, 65, 55)>
+    <InlineData(i68MsgBox.DialogStyle.ConflictYN, "Yes,No", 0, 225, 155, 60)>
+    <InlineData(i68MsgBox.DialogStyle.ExceptionYNC, "Yes,No,Cancel", 0, 215, 65, 55)>
+    <InlineData(i68MsgBox.DialogStyle.GenericInput, "Ok,Cancel", 1, 75, 145, 230)>
+    <InlineData(i68MsgBox.DialogStyle.RangeInput, "Ok,Cancel", 2, 75, 145, 230)>
+    Public Sub MsgBox_EachStyleGroupAddsItsButtonsTextBoxesAndColour(ByVal style As i68MsgBox.DialogStyle, ByVal buttons As String, ByVal textBoxes As Integer, ByVal r As Integer, ByVal g As Integer, ByVal b As Integer)
+        Using box As New i68MsgBox(style, "Title", "Message")
+            Assert.Equal(buttons, Captions(box))
+            Assert.Equal(textBoxes, box.Controls.OfType(Of i68Text)().Count())
+            Assert.Equal(Color.FromArgb(r, g, b).ToArgb(), box.BackColor.ToArgb())
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(i68MsgBox.DialogStyle.Information, "Ok", DialogResult.OK)>
+    <InlineData(i68MsgBox.DialogStyle.QuestionYNC, "Yes", DialogResult.Yes)>
+    <InlineData(i68MsgBox.DialogStyle.QuestionYNC, "No", DialogResult.No)>
+    <InlineData(i68MsgBox.DialogStyle.GenericInput, "Cancel", DialogResult.Cancel)>
+    Public Sub MsgBox_EachButtonClosesTheDialogWithItsResult(ByVal style As i68MsgBox.DialogStyle, ByVal caption As String, ByVal expected As DialogResult)
+        Dim box As New i68MsgBox(style, "Title", "Message")
+        box.Show()
+        Run(box.Controls.OfType(Of i68BevelButton)().Single(Function(button) button.Caption = caption), "OnClick", EventArgs.Empty)
+        Assert.Equal(expected, box.DialogResult)
+        Assert.False(box.Visible)
+        box.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ListBox_ListsTheItemsPreselectsTheFirstAndADoubleClickPicks()
+        Dim picker As New i68BevelListBox("Pick one", New List(Of String) From {"Red", "Green", "Blue"})
+        Dim list As ListBox = picker.Controls.OfType(Of ListBox)().Single()
+        Assert.Equal({"Red", "Green", "Blue"}, list.Items.Cast(Of String)().ToArray())
+        Assert.Equal(0, picker.SelectedIndex)
+
+        list.SelectedIndex = 2
+        Run(list, "OnDoubleClick", EventArgs.Empty)
+        Assert.Equal(2, picker.SelectedIndex)
+        Assert.True(picker.IsDisposed)
+    End Sub
+
+    <Theory>
+    <InlineData(Keys.Escape)>
+    <InlineData(Keys.End)>
+    Public Sub ListBox_EscOrEndCancelsWithMinusOneAndCloses(ByVal key As Keys)
+        Dim picker As New i68BevelListBox("Pick one", New List(Of String) From {"Red", "Green"})
+        Run(picker, "OnKeyDown", New KeyEventArgs(key))
+        Assert.Equal(-1, picker.SelectedIndex)
+        Assert.True(picker.IsDisposed)
+    End Sub
+
+    <Fact>
+    Public Sub ListBox_MainColorGivesTheTitleItsLightAndDarkShades()
+        Using picker As New i68BevelListBox()
+            picker.MainColor = Color.Firebrick
+            Dim title As i68Label = picker.Controls.OfType(Of i68Label)().Single()
+            Assert.Equal(ControlPaint.Dark(Color.Firebrick, 0.1), title.ForeColor)
+            Assert.Equal(ControlPaint.Light(Color.Firebrick, 0.55), title.BackColor)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BevelButton_AClickShowsThePressedLookAndEndsReleased()
+        Using button As New i68BevelButton()
+            Dim raisedDuringClick As Boolean
+            AddHandler button.Click, Sub() raisedDuringClick = button.IsRaised
+            Run(button, "OnClick", EventArgs.Empty)
+            Assert.True(raisedDuringClick)
+            Assert.False(button.IsRaised)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BevelButton_HoverShowsHoverColorAndLeavingRestoresTheColourItHad()
+        Using button As New i68BevelButton()
+            button.IsMouseActive = True
+            button.BackColor = Color.SlateGray
+            button.HoverColor = Color.DarkGreen
+            Run(button, "OnMouseEnter", EventArgs.Empty)
+            Assert.Equal(Color.DarkGreen, button.BackColor)
+            Run(button, "OnMouseLeave", EventArgs.Empty)
+            Assert.Equal(Color.SlateGray, button.BackColor)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BevelButton_BorderSizeAboveTenFallsBackToTwoAndThePressedBorderIsHalf()
+        Using button As New i68BevelButton()
+            button.BorderSize = 12
+            Assert.Equal(2.0F, button.BorderSize)
+            button.BorderSize = 9
+            Assert.Equal(4.0F, Field(button, "sRaisedBorderSize"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BevelBox_BorderSizeAboveTenFallsBackToTwoAndTheColourGivesItsShades()
+        Using box As New i68BevelBox()
+            box.BorderSize = 12
+            Assert.Equal(2.0F, box.BorderSize)
+            box.BorderSize = 10
+            Assert.Equal(10.0F, box.BorderSize)
+            box.BorderColor = Color.SlateGray
+            Assert.Equal(ControlPaint.Light(Color.SlateGray, 0.55), Field(box, "colorLight"))
+            Assert.Equal(ControlPaint.Dark(Color.SlateGray, 0.1), Field(box, "colorDark"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Label_TextAlignMapsToTheStringFormatAlignment()
+        Dim expected As New Dictionary(Of ContentAlignment, StringAlignment()) From {
+            {ContentAlignment.TopLeft, {StringAlignment.Near, StringAlignment.Near}},
+            {ContentAlignment.TopRight, {StringAlignment.Far, StringAlignment.Near}},
+            {ContentAlignment.MiddleCenter, {StringAlignment.Center, StringAlignment.Center}},
+            {ContentAlignment.BottomLeft, {StringAlignment.Near, StringAlignment.Far}},
+            {ContentAlignment.BottomCenter, {StringAlignment.Center, StringAlignment.Far}}}
+        Using label As New i68Label()
+            For Each pair As KeyValuePair(Of ContentAlignment, StringAlignment()) In expected
+                label.TextAlign = pair.Key
+                Dim format As StringFormat = Field(label, "_TextAlignFormat")
+                Assert.Equal(pair.Value, {format.Alignment, format.LineAlignment})
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Label_ResizeMakesRoomForTheShadow()
+        Using label As New i68Label()
+            label.Text = "Opening application"
+            label.ShadowOffsets = New Point(3, 4)
+            label.AutoSize = True
+            Dim measured As Size = label.Size
+            label.Resize()
+            Assert.Equal(New Size(measured.Width + 30, measured.Height + 1), label.Size)
+            Assert.False(label.AutoSize)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Label_HoverColourShowsOnlyWhenMouseReactionIsOn()
+        Using label As New i68Label()
+            label.ForeColor = Color.DarkOrange
+            label.HoverColor = Color.Lime
+            Run(label, "OnMouseHover", EventArgs.Empty)
+            Assert.Equal(Color.Lime, Field(label, "_DrawingColor"))
+            Run(label, "OnMouseLeave", EventArgs.Empty)
+            Assert.Equal(Color.DarkOrange, Field(label, "_DrawingColor"))
+            label.IsMouseActive = False
+            Run(label, "OnMouseHover", EventArgs.Empty)
+            Assert.Equal(Color.DarkOrange, Field(label, "_DrawingColor"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Text_CtrlCXVAndZActOnTheText()
+        Using form As New Form(), box As New i68Text()
+            form.Controls.Add(box)
+            form.Show()
+            box.Text = "hello world"
+            box.Select(0, 6)
+            Run(box, "OnKeyUp", New KeyEventArgs(Keys.Control Or Keys.C))
+            Assert.Equal("hello ", Clipboard.GetText())
+            Assert.Equal("hello world", box.Text)
+
+            Run(box, "OnKeyUp", New KeyEventArgs(Keys.Control Or Keys.X))
+            Assert.Equal("world", box.Text)
+
+            box.Select(box.TextLength, 0)
+            Run(box, "OnKeyUp", New KeyEventArgs(Keys.Control Or Keys.V))
+            Assert.Equal("worldhello ", box.Text)
+
+            Run(box, "OnKeyUp", New KeyEventArgs(Keys.Control Or Keys.Z))
+            Assert.Equal("world", box.Text)
+        End Using
+    End Sub
+
+End Class
