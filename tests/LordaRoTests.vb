@@ -96,6 +96,29 @@ Public Class LordaRoTests
     End Sub
 
     <Fact>
+    Public Sub BevelButton_ShowsItsCaptionOnScreen()
+        Using box As New i68MsgBox(i68MsgBox.DialogStyle.Information, "Title", "Message")
+            box.Show()
+            Dim button As i68BevelButton = box.Controls.OfType(Of i68BevelButton)().Single()
+            Dim area As Rectangle = button.RectangleToScreen(New Rectangle(10, 10, button.Width - 20, button.Height - 20))
+            Using shot As New Bitmap(area.Width, area.Height)
+                For attempt As Integer = 1 To 20
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(50)
+                Next
+                Graphics.FromImage(shot).CopyFromScreen(area.Location, Point.Empty, area.Size)
+                Dim captionPixels As Integer = 0
+                For x As Integer = 0 To shot.Width - 1
+                    For y As Integer = 0 To shot.Height - 1
+                        If shot.GetPixel(x, y).GetBrightness() < 0.2 Then captionPixels += 1
+                    Next
+                Next
+                Assert.True(captionPixels > 20, captionPixels & " caption pixels")
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BevelButton_HoverShowsHoverColorAndLeavingRestoresTheColourItHad()
         Using button As New i68BevelButton()
             button.IsMouseActive = True

@@ -97,7 +97,7 @@ Public Class RegeneratorTests
     Public Sub Info_OpensTheInformerWhichEscCloses()
         Run("mnuDxInfo_Click", form.mnuDxInfo, EventArgs.Empty)
         Dim info As Informer = Application.OpenForms.OfType(Of Informer)().Single()
-        Assert.StartsWith("alveNix" & vbCrLf & "version 1.0", info.Controls(0).Text)
+        Assert.StartsWith("alveNix" & vbCrLf & "version 1.0", info.Controls(0).Controls(0).Text)
         LordaRoTests.Run(info, "OnKeyDown", New KeyEventArgs(Keys.Escape))
         Assert.Empty(Application.OpenForms.OfType(Of Informer)())
     End Sub
@@ -205,13 +205,18 @@ Public Class RegeneratorTests
     End Sub
 
     <Fact>
-    Public Sub SystemManager_NamesOnlyWindowsVersionsAndListsFilesInSubfolders()
+    Public Sub SystemManager_NamesOnlyWindowsVersionsListsFilesInSubfoldersAndClearsReadOnly()
         Assert.Equal(Environment.OSVersion.VersionString, New SystemManager().GetOSVersion())
         Dim files As New List(Of String)
         Dim manager As New SystemManager
         manager.SearchPathFiles(Path.Combine(game, "Game"), files)
         Assert.Contains(GameFile(Path.Combine("data", "ui", "flag.png")), files)
         Assert.Equal(4, files.Count)
+
+        File.SetAttributes(GameFile("data2.big"), FileAttributes.ReadOnly)
+        Assert.True(manager.IsReadOnly(GameFile("data2.big")))
+        Assert.True(manager.ChangeAttributes(game))
+        Assert.False(manager.IsReadOnly(GameFile("data2.big")))
     End Sub
 
 End Class

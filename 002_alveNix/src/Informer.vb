@@ -6,6 +6,7 @@ Imports lordaRo
 Public Class Informer
     Inherits System.Windows.Forms.Form
 
+    Private WithEvents boxInfo As New i68BevelBox
     Private WithEvents lblInfo As New i68Label
 
     Public Sub New()
@@ -17,6 +18,12 @@ Public Class Informer
         KeyPreview = True
         TopMost = True
 
+        boxInfo.Dock = DockStyle.Fill
+        boxInfo.Padding = New Padding(6)
+        boxInfo.BorderColor = Color.SlateGray
+        boxInfo.BorderSize = 5
+        boxInfo.BorderStyle = ButtonBorderStyle.Outset
+
         lblInfo.Dock = DockStyle.Fill
         lblInfo.Font = New Font("Verdana", 12.0!, FontStyle.Bold)
         lblInfo.ForeColor = Color.DarkOrange
@@ -25,10 +32,11 @@ Public Class Informer
         lblInfo.IsMouseActive = False
         lblInfo.TextAlign = ContentAlignment.MiddleCenter
         lblInfo.Text = My.Application.Info.ProductName & vbCrLf & "version " & My.Application.Info.Version.ToString
-        Controls.Add(lblInfo)
+        boxInfo.Controls.Add(lblInfo)
+        Controls.Add(boxInfo)
     End Sub
 
-    Private Sub Informer_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Click, lblInfo.Click
+    Private Sub Informer_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Click, boxInfo.Click, lblInfo.Click
         Close()
     End Sub
 
