@@ -45,7 +45,7 @@ Public Class FifaFSWorker
     ''' </summary>
     Public Sub GenerateBHFile()
         Dim entries As List(Of BigEntry) = ReadBigEntries()
-        Using writer As New BinaryWriter(File.Create(BHFilePath()))
+        Using writer As New BinaryWriter(File.Create(ArchiveFile(".bh")))
             writer.Write(Encoding.ASCII.GetBytes("BHVC"))
             WriteBigEndian(writer, CUInt(entries.Count))
             For Each entry As BigEntry In entries
@@ -61,13 +61,13 @@ Public Class FifaFSWorker
     ''' without it stays as it is.
     ''' </summary>
     Public Sub DeleteBHReference()
-        Dim bh As Byte() = File.ReadAllBytes(BHFilePath())
+        Dim bh As Byte() = File.ReadAllBytes(ArchiveFile(".bh"))
         Dim count As UInteger = ReadBigEndian(bh, 4)
         Dim hash As UInteger = NameHash(WorkingFile)
         For i As Integer = 0 To CInt(count) - 1
             Dim record As Integer = 8 + i * 12
             If ReadBigEndian(bh, record) = hash Then
-                Using writer As New BinaryWriter(File.Create(BHFilePath()))
+                Using writer As New BinaryWriter(File.Create(ArchiveFile(".bh")))
                     writer.Write(bh, 0, 4)
                     WriteBigEndian(writer, count - 1UI)
                     writer.Write(bh, 8, record - 8)
@@ -78,13 +78,16 @@ Public Class FifaFSWorker
         Next
     End Sub
 
-    Private Function BHFilePath() As String
-        Return Path.Combine(FifaPath, "Game", CurrentBigFile & ".bh")
+    ''' <summary>
+    ''' The archive's file with that extension, in the Game folder.
+    ''' </summary>
+    Private Function ArchiveFile(ByVal extension As String) As String
+        Return Path.Combine(FifaPath, "Game", CurrentBigFile & extension)
     End Function
 
     Private Function ReadBigEntries() As List(Of BigEntry)
         Dim entries As New List(Of BigEntry)
-        Using reader As New BinaryReader(File.OpenRead(Path.Combine(FifaPath, "Game", CurrentBigFile & ".big")))
+        Using reader As New BinaryReader(File.OpenRead(ArchiveFile(".big")))
             Dim magic As String = Encoding.ASCII.GetString(reader.ReadBytes(4))
             If magic <> "BIGF" And magic <> "BIG4" Then Throw New InvalidDataException(CurrentBigFile & ".big is not a BIG archive.")
             reader.ReadUInt32() 'Archive size, little-endian
