@@ -142,6 +142,16 @@ Public Class LordaRoTests
     End Sub
 
     <Fact>
+    Public Sub BevelButton_TheDesignerSavesAStyleOtherThanTheConstructorsOwn()
+        Using button As New i68BevelButton()
+            Dim style As ComponentModel.PropertyDescriptor = ComponentModel.TypeDescriptor.GetProperties(button)("BorderStyle")
+            Assert.False(style.ShouldSerializeValue(button))
+            button.BorderStyle = ButtonBorderStyle.Outset
+            Assert.True(style.ShouldSerializeValue(button))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BevelBox_BorderSizeAboveTenFallsBackToTwoAndTheColourGivesItsShades()
         Using box As New i68BevelBox()
             box.BorderSize = 12
@@ -168,6 +178,33 @@ Public Class LordaRoTests
                 Dim format As StringFormat = Field(label, "_TextAlignFormat")
                 Assert.Equal(pair.Value, {format.Alignment, format.LineAlignment})
             Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Label_ShadowEndsAtItsOffsetsEvenWithAZeroOne()
+        Using label As New i68Label()
+            label.Size = New Size(60, 50)
+            label.Font = New Font(label.Font.FontFamily, 20, FontStyle.Bold)
+            label.Text = "I"
+            label.ForeColor = Color.Black
+            label.ShadowColor = Color.Black
+            Dim rightmostInk = Function(ByVal offsets As Point) As Integer
+                                   label.ShadowOffsets = offsets
+                                   Using shot As New Bitmap(label.Width, label.Height), g As Graphics = Graphics.FromImage(shot)
+                                       g.Clear(Color.White)
+                                       Run(label, "OnPaint", New PaintEventArgs(g, label.ClientRectangle))
+                                       For x As Integer = shot.Width - 1 To 0 Step -1
+                                           For y As Integer = 0 To shot.Height - 1
+                                               If shot.GetPixel(x, y).GetBrightness() < 0.9 Then Return x
+                                           Next
+                                       Next
+                                   End Using
+                                   Return -1
+                               End Function
+            Dim textOnly As Integer = rightmostInk(New Point(0, 0))
+            Assert.Equal(textOnly, rightmostInk(New Point(0, 3)))
+            Assert.InRange(rightmostInk(New Point(2, 3)), textOnly, textOnly + 1)
         End Using
     End Sub
 
@@ -199,26 +236,51 @@ Public Class LordaRoTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Sends real key presses to the window under the pointer, then lets the form handle them.
+    ''' </summary>
+    Private Shared Sub PressKeys(ByVal xdotoolArguments As String)
+        Process.Start("xdotool", xdotoolArguments).WaitForExit()
+        For attempt As Integer = 1 To 10
+            Application.DoEvents()
+            Threading.Thread.Sleep(30)
+        Next
+    End Sub
+
     <Fact>
-    Public Sub Text_CtrlCXVAndZActOnTheText()
+    Public Sub Text_CtrlCXVAndZPressedOnScreenActOnceEach()
         Using form As New Form(), box As New i68Text()
             form.Controls.Add(box)
             form.Show()
             box.Text = "hello world"
+            Dim spot As Point = box.PointToScreen(New Point(box.Width \ 2, box.Height \ 2))
+            PressKeys("mousemove " & spot.X & " " & spot.Y & " click 1")
             box.Select(0, 6)
-            Run(box, "OnKeyUp", New KeyEventArgs(Keys.Control Or Keys.C))
+            PressKeys("keydown ctrl key c keyup ctrl")
             Assert.Equal("hello ", Clipboard.GetText())
             Assert.Equal("hello world", box.Text)
 
-            Run(box, "OnKeyUp", New KeyEventArgs(Keys.Control Or Keys.X))
+            PressKeys("keydown ctrl key x keyup ctrl")
             Assert.Equal("world", box.Text)
 
             box.Select(box.TextLength, 0)
-            Run(box, "OnKeyUp", New KeyEventArgs(Keys.Control Or Keys.V))
+            PressKeys("keydown ctrl key v keyup ctrl")
             Assert.Equal("worldhello ", box.Text)
 
-            Run(box, "OnKeyUp", New KeyEventArgs(Keys.Control Or Keys.Z))
+            PressKeys("keydown ctrl key z keyup ctrl")
             Assert.Equal("world", box.Text)
+            PressKeys("mousemove 0 0")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Text_AddingToAFormKeepsTheDesignersEnabledAndLook()
+        Using form As New Form(), box As New i68Text()
+            box.Enabled = False
+            box.DisabledLook = "Grey"
+            form.Controls.Add(box)
+            Assert.False(box.Enabled)
+            Assert.Equal("Grey", box.DisabledLook)
         End Using
     End Sub
 

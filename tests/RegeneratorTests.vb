@@ -142,6 +142,7 @@ Public Class RegeneratorTests
     Public Sub Exit_DeletesTheWorkingFolderAndClosesTheWindow()
         OpenSystem()
         Run("btnCancel_Click", form.btnCancel, EventArgs.Empty)
+        Assert.False(form.btnCancel.Enabled)
         Dim deadline As Date = Date.Now.AddSeconds(15)
         Do Until form.IsDisposed OrElse Date.Now > deadline
             Application.DoEvents()

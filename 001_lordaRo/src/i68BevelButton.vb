@@ -52,7 +52,7 @@ Public Class i68BevelButton
 	
 	<Category("Appearance"), _
 	Description("The border color used to paint the control."), _
-	DefaultValue(GetType(Color), "WindowFrame")> _
+	DefaultValue(GetType(Color), "Control")> _
 	Public Property BorderColor() As Color
 		Get
 			Return _BorderColor
@@ -89,7 +89,7 @@ Public Class i68BevelButton
 
 	<Category("Appearance"), _
 	Description("The style of the border."), _
-	DefaultValue(ButtonBorderStyle.Outset)> _
+	DefaultValue(ButtonBorderStyle.Solid)> _
 	Public Overridable Property BorderStyle() As ButtonBorderStyle
 		Get
 			Return _BorderStyle
@@ -118,7 +118,7 @@ Public Class i68BevelButton
 
 	<Category("Appearance"), _
 	Description("The color used when mouse is over the control."), _
-	DefaultValue(GetType(Color), "WindowFrame")> _
+	DefaultValue(GetType(Color), "SkyBlue")> _
 	Public Property HoverColor() As Color
 		Get
 			Return _HoverColor

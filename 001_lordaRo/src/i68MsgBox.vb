@@ -437,6 +437,7 @@ Public Class i68MsgBox
         g.FillPath(gradientBrush, path)
 
         gradientBrush.Dispose()
+        path.Dispose()
     End Sub
 
     Private Sub DrawBorder(ByVal g As Graphics, ByVal rectangle As Rectangle)

@@ -3,8 +3,11 @@ Public Class i68Text
 
     Private _DisabledLook As String = "Coloured"
 
+    'Inizializzato con valori default
     Public Sub New()
         MyBase.New()
+        Me.Enabled = True
+        Me.DisabledLook = "Coloured"
     End Sub
 
 #Region "DesignTime"
@@ -26,30 +29,32 @@ Public Class i68Text
 #End Region
 
 #Region "Initialize"
-    'Inizializzato con valori default
     Protected Overrides Sub InitLayout()
         MyBase.InitLayout()
-        Me.Enabled = True
-        Me.DisabledLook = "Coloured"
     End Sub
 
 #End Region
 
 #Region "Methods"
 
-    Protected Sub KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
+    Protected Sub KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         If e.Control = True Then
             ' Key codes 67, 86, 88 and 90 are Keys.C, V, X and Z, so only Ctrl+C, Ctrl+V, Ctrl+X
             ' and Ctrl+Z act here. Under Mono KeyValue carries the modifier bits too, KeyCode does not.
+            ' These act on key down in place of the box's own handling, which each case suppresses.
             Select Case e.KeyCode
                 Case 67
+                    e.SuppressKeyPress = True
                     If sender.SelectionLength > 0 Then CType(sender, i68Text).Copy()
                 Case 86
+                    e.SuppressKeyPress = True
                     ' Paste only when the clipboard holds text.
                     If Clipboard.GetDataObject().GetDataPresent(DataFormats.Text) Then CType(sender, i68Text).Paste()
                 Case 88
+                    e.SuppressKeyPress = True
                     If (CType(sender, i68Text).SelectedText <> "") Then CType(sender, i68Text).Cut()
                 Case 90
+                    e.SuppressKeyPress = True
                     If CType(sender, i68Text).CanUndo Then
                         CType(sender, i68Text).Undo()
                         ' Clearing the buffer after undoing means a second Ctrl+Z cannot reverse

@@ -299,6 +299,8 @@ Public Class Regenerator
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         'Asks for confirmation when app is closed while work is still running
         If snStopCommandReceived = True AndAlso MostraMessaggio(13, "") = Windows.Forms.DialogResult.No Then Exit Sub
+        ' A second click during the closing pause would start the busy worker again.
+        btnCancel.ForeColor = colorGrayed : btnCancel.Enabled = False
         strCurrentOperation = "Close"
         lblStatus.Text = ""
         lblStatus.Refresh()
@@ -324,6 +326,8 @@ Public Class Regenerator
 
     Private Sub btnFlag_Click(sender As System.Object, e As System.EventArgs) Handles btnFlag.Click
         snIsInternationalMode = Not snIsInternationalMode
+        ' The image shown so far is released once the new one is in place.
+        Dim imgShown As Image = btnFlag.BackgroundImage
 
         ' The button shows the flag of the language a click will switch to, not the current one.
         If snIsInternationalMode = True Then
@@ -334,6 +338,7 @@ Public Class Regenerator
             Dim imgFlag As Image = Image.FromFile(IO.Path.Combine(Application.StartupPath, "PrgData", "i68FRint.jpg"))
             btnFlag.BackgroundImage = imgFlag
         End If
+        imgShown.Dispose()
 
         ' Both the tooltips and the menu texts depend on snIsInternationalMode, so both are
         ' rebuilt.
