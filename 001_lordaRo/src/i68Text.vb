@@ -28,16 +28,9 @@ Public Class i68Text
 
 #End Region
 
-#Region "Initialize"
-    Protected Overrides Sub InitLayout()
-        MyBase.InitLayout()
-    End Sub
-
-#End Region
-
 #Region "Methods"
 
-    Protected Sub KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
+    Protected Sub KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         If e.Control = True Then
             ' Key codes 67, 86, 88 and 90 are Keys.C, V, X and Z, so only Ctrl+C, Ctrl+V, Ctrl+X
             ' and Ctrl+Z act here. Under Mono KeyValue carries the modifier bits too, KeyCode does not.
