@@ -133,10 +133,9 @@ Public Class i68BevelBox
 		If Me.ClientRectangle.Width = 0 Then rectBorder.Width += 1
 		If Me.ClientRectangle.Height = 0 Then rectBorder.Height += 1
 
-		Dim hWnd As IntPtr = Me.Handle         ' Get the handle to apply the GDI 
 		' Drawing goes through a Graphics created from the window handle, not the one given to
 		' the paint handler, so it must be disposed here.
-		Dim MainGraphics As Graphics = Graphics.FromHwnd(hWnd) ' Get the Graphics object
+		Dim MainGraphics As Graphics = Graphics.FromHwnd(Me.Handle) ' Get the Graphics object
 		Dim pea As New PaintEventArgs(MainGraphics, rectBorder) '' l'EventArg giusto da Assegnare al Grahics 
 		' Draw the border - If the Clipping Rectangle is 0 then the last 
 		' parameter of DrawBorder is empty

@@ -310,10 +310,9 @@ Public Class i68BevelButton
 		If Me.ClientRectangle.Width = 0 Then rectBorder.Width += 1
 		If Me.ClientRectangle.Height = 0 Then rectBorder.Height += 1
 
-		Dim hWnd As IntPtr = Me.Handle         ' Get the handle to apply the GDI 
 		' This Graphics comes from the window handle, not from the paint handler, so it is
 		' disposed here.
-		Dim MainGraphics As Graphics = Graphics.FromHwnd(hWnd) ' Get the Graphics object
+		Dim MainGraphics As Graphics = Graphics.FromHwnd(Me.Handle) ' Get the Graphics object
 		Dim pea As New PaintEventArgs(MainGraphics, rectBorder)
 
 		' Both branches use the same colours; only the width changes, BorderSize normally and
@@ -355,8 +354,7 @@ Public Class i68BevelButton
 	End Sub
 
 	Protected Sub DrawString()
-		Dim hWnd As IntPtr = Me.Handle         ' Get the handle to apply the GDI
-		Dim MainGraphics As Graphics = Graphics.FromHwnd(hWnd) ' Get the Graphics object
+		Dim MainGraphics As Graphics = Graphics.FromHwnd(Me.Handle) ' Get the Graphics object
 		Dim cpSize As SizeF                      'Size of the caption
 		Dim x, y As Integer
 		Dim csb As SolidBrush
@@ -366,7 +364,7 @@ Public Class i68BevelButton
 		' 29; text wider than the control gives a negative offset.
 		x = (CLng(Width - cpSize.Width) \ 2)
 		y = (CLng(Height - cpSize.Height) \ 2)
-		csb = New SolidBrush(CType(ForeColor, System.Drawing.Color))
+		csb = New SolidBrush(ForeColor)
 		MainGraphics.DrawString(Caption, Font, csb, x, y)
 		csb.Dispose()
 		MainGraphics.Dispose()

@@ -200,10 +200,9 @@ Public Class i68BevelListBox
         If rectangle.Width = 0 Then rectangle.Width += 1
         If rectangle.Height = 0 Then rectangle.Height += 1
 
-        Dim hwnd As IntPtr = Me.Handle
         ' The border is drawn through a new Graphics for the window handle. Only that object is
         ' disposed below, never the one passed in from OnPaintBackground.
-        g = Graphics.FromHwnd(hwnd)
+        g = Graphics.FromHwnd(Me.Handle)
 
         Dim args As New PaintEventArgs(g, rectangle)
         ControlPaint.DrawBorder(args.Graphics, args.ClipRectangle, colorLight, CInt(_BorderSize), _BorderStyle,

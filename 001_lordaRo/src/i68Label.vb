@@ -149,17 +149,17 @@ Public Class i68Label
             shcolor = Color.DarkGray
         End If
 
-        Dim rct As Object = CType(ClientRectangle, RectangleF)
-        Dim maxOffset As Object = Math.Max(_ShadowOffsetsXY.X, _ShadowOffsetsXY.Y)
+        Dim rct As RectangleF = ClientRectangle
+        Dim maxOffset As Integer = Math.Max(_ShadowOffsetsXY.X, _ShadowOffsetsXY.Y)
         ' Shadow layers are drawn first so the main text at the end paints over them.
-        For i As Integer = 1 To CInt(maxOffset)
+        For i As Integer = 1 To maxOffset
             rct.Offset(_ShadowOffsetsXY.X / maxOffset, _ShadowOffsetsXY.Y / maxOffset)
             ' With offsets (2, 2), maxOffset is 2 and each pass shifts the rectangle by (1,
             ' 1). Alpha is 50 on the first pass and 0 on the second, so the shadow fades out
             ' as it moves away from the text. With (2, 3) each pass shifts by (2/3, 1), so the
             ' last pass lies at the offsets.
             Using shadowBrush As New SolidBrush(Color.FromArgb(CInt(100 - (100 * i / maxOffset)), shcolor))
-                pe.Graphics.DrawString(Text, Font, shadowBrush, CType(rct, RectangleF), _TextAlignFormat)
+                pe.Graphics.DrawString(Text, Font, shadowBrush, rct, _TextAlignFormat)
             End Using
         Next
         ' The main text uses the unshifted client rectangle, so alignment is the same with or

@@ -63,8 +63,7 @@ Public Class i68MsgBox
 
         SuspendLayout()
         ' The title is the application's product name.
-        Dim title As String = Application.ProductName
-        InitialiseComponents(style, title, message)
+        InitialiseComponents(style, Application.ProductName, message)
         CustomizeLayout()
         ResumeLayout()
     End Sub
@@ -420,7 +419,6 @@ Public Class i68MsgBox
     Private TopPaddingPercentValue As Single
 
     Private Sub DrawArea(ByVal g As Graphics, ByVal rectangle As Rectangle)
-        Dim r As Rectangle = rectangle
         ' LinearGradientBrush throws on a zero-width or zero-height rectangle, so an empty client
         ' area is widened to one pixel before the brush is made.
         If rectangle.Width = 0 Then
@@ -444,8 +442,7 @@ Public Class i68MsgBox
         If rectangle.Width = 0 Then rectangle.Width += 1
         If rectangle.Height = 0 Then rectangle.Height += 1
 
-        Dim ptr As IntPtr = Handle
-        g = Graphics.FromHwnd(ptr)
+        g = Graphics.FromHwnd(Handle)
         Dim p As PaintEventArgs = New PaintEventArgs(g, rectangle)
 
         ' The arguments run left, top, right, bottom. Left and top use the light colour and right

@@ -32,27 +32,27 @@ Public Class i68Text
 
     Protected Sub KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         If e.Control = True Then
-            ' Key codes 67, 86, 88 and 90 are Keys.C, V, X and Z, so only Ctrl+C, Ctrl+V, Ctrl+X
-            ' and Ctrl+Z act here. Under Mono KeyValue carries the modifier bits too, KeyCode does not.
+            ' Only Ctrl+C, Ctrl+V, Ctrl+X and Ctrl+Z act here. Under Mono KeyValue carries the
+            ' modifier bits too, KeyCode does not.
             ' These act on key down in place of the box's own handling, which each case suppresses.
             Select Case e.KeyCode
-                Case 67
+                Case Keys.C
                     e.SuppressKeyPress = True
-                    If sender.SelectionLength > 0 Then CType(sender, i68Text).Copy()
-                Case 86
+                    If SelectionLength > 0 Then Copy()
+                Case Keys.V
                     e.SuppressKeyPress = True
                     ' Paste only when the clipboard holds text.
-                    If Clipboard.GetDataObject().GetDataPresent(DataFormats.Text) Then CType(sender, i68Text).Paste()
-                Case 88
+                    If Clipboard.GetDataObject().GetDataPresent(DataFormats.Text) Then Paste()
+                Case Keys.X
                     e.SuppressKeyPress = True
-                    If (CType(sender, i68Text).SelectedText <> "") Then CType(sender, i68Text).Cut()
-                Case 90
+                    If (SelectedText <> "") Then Cut()
+                Case Keys.Z
                     e.SuppressKeyPress = True
-                    If CType(sender, i68Text).CanUndo Then
-                        CType(sender, i68Text).Undo()
+                    If CanUndo Then
+                        Undo()
                         ' Clearing the buffer after undoing means a second Ctrl+Z cannot reverse
                         ' the undo.
-                        CType(sender, i68Text).ClearUndo()
+                        ClearUndo()
                     End If
             End Select
         End If
