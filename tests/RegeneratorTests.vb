@@ -115,7 +115,7 @@ Public Class RegeneratorTests
                                     Next
                                 End Sub
         closer.Start()
-        Run("mnuDxSearchPath_Click", form.mnuDxGameFolder, EventArgs.Empty)
+        Run("mnuDxGameFolder_Click", form.mnuDxGameFolder, EventArgs.Empty)
         closer.Dispose()
         Assert.True(File.Exists(Path.Combine(workingPath, "data2.txt")))
         Assert.Equal("FIFA 11 found at" & vbCrLf & game, form.lblMain.Text)

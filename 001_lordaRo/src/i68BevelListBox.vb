@@ -117,12 +117,12 @@ Public Class i68BevelListBox
 
 #Region "CONTROLS EVENTS"
 
-    Private Sub lboxFiles_DoubleClick(sender As Object, e As EventArgs) Handles ItemList.DoubleClick
+    Private Sub ItemList_DoubleClick(sender As Object, e As EventArgs) Handles ItemList.DoubleClick
         SelectedIndex = ItemList.SelectedIndex
         Me.Dispose()
     End Sub
 
-    Private Sub lboxFiles_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ItemList.SelectedIndexChanged
+    Private Sub ItemList_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ItemList.SelectedIndexChanged
         SelectedIndex = ItemList.SelectedIndex
     End Sub
 

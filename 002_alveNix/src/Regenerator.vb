@@ -273,7 +273,7 @@ Public Class Regenerator
     End Sub
 
 
-    Private Sub Trasformer_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub Regenerator_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
         'Checks for quit command
         If e.KeyCode = Keys.End Or e.KeyCode = Keys.Escape Then
             ' The quit keys are ignored during the listed operations. During "Patching" they ask
@@ -505,7 +505,7 @@ Public Class Regenerator
 
 #Region "Options"
 
-    Private Sub cbExt_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chboxBar.CheckedChanged
+    Private Sub chboxBar_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chboxBar.CheckedChanged
 
         If chboxBar.Checked = True Then
             If snIsInternationalMode = True Then
@@ -1244,7 +1244,7 @@ Public Class Regenerator
     ''' If the dialog is cancelled, GamePath is unchanged, but the checks and list rebuild still run
     ''' on it.
     ''' </summary>
-    Private Sub mnuDxSearchPath_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDxGameFolder.Click
+    Private Sub mnuDxGameFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDxGameFolder.Click
 
         CercaPercorsoPrincipale()
         InizializzaSistema()
