@@ -12,10 +12,9 @@ Public Class Regenerator
     Public colorGreen As Color = Color.LimeGreen
 
     ''' <summary>
-    ''' manager is typed Object, so IsReadOnly and ChangeAttributes are bound at run time. Some
-    ''' methods declare a local named manager that hides this field.
+    ''' Some methods declare a local named manager that hides this field.
     ''' </summary>
-    Public manager As Object = New SystemManager
+    Public manager As New SystemManager
     Public fifaManager As New FifaManager
 
     'Work variables
@@ -202,7 +201,7 @@ Public Class Regenerator
         'Checks for operating system compatibility
         Dim manager As New SystemManager
         fifaManager.GameVersionFor = FifaManager.GameVersions.Fifa11
-        fifaManager.OS = CStr(manager.GetOSVersion)
+        fifaManager.OS = manager.GetOSVersion
         fifaManager.Architecture = manager.GetOSArchitectureLegacy
         ' The listed systems pass silently. Any other system asks for confirmation, and "No" ends
         ' the process at once.
@@ -265,10 +264,9 @@ Public Class Regenerator
         Dim trdFlash As New System.Threading.Thread(AddressOf SimulaEffettoFlashing)
         trdFlash.Start()
 
-        Dim workarg As String = "AvviaSistema"
         ' The form's controls stay disabled until this job completes and
         ' bwMaster_RunWorkerCompleted re-enables them.
-        bwMaster.RunWorkerAsync(workarg)
+        bwMaster.RunWorkerAsync("AvviaSistema")
 
     End Sub
 
@@ -310,9 +308,8 @@ Public Class Regenerator
         lblStatus.Text = "Closing environment...             "
         AggiornaSegnalazioniStato()
 
-        Dim workarg As String = "ChiudiSistema"
         ' ChiudiApplicazione runs in RunWorkerCompleted after the 3 second pause in DoWork.
-        bwMaster.RunWorkerAsync(workarg)
+        bwMaster.RunWorkerAsync("ChiudiSistema")
 
         snIsFlashingActive = True
         snIsMultiThreadsRunning = True
@@ -670,7 +667,6 @@ Public Class Regenerator
         'Searches for string in written path files
         'Returns folder index if found
         Dim snCnt As Integer
-        Dim worker As New FifaFSWorker
         Dim txtWork As New TXTFile
         ' The search key is lowercased and uses forward slashes. The data<n>.txt lists are
         ' searched only in this form.
@@ -1170,9 +1166,7 @@ Public Class Regenerator
                         MsgBody = MsgBody & vbCrLf & "'fifa.db.i68AT'. Can't perform operation."
                 End Select
             Case 90 To 99 'i68Games messages
-                Dim n As Integer
-                n = MsgCode
-                Select Case n
+                Select Case MsgCode
                     Case 90
                         DlgStd = DialogStyle.Information
                         MsgHead = "Foxy's error..."
