@@ -369,6 +369,8 @@ Public Class Regenerator
             ' even if the form goes away.
             trdExecute.IsBackground = False
             trdExecute.Priority = System.Threading.ThreadPriority.Highest
+            ' The worker writes labels before its helper threads switch the check off.
+            Control.CheckForIllegalCrossThreadCalls = False
             trdExecute.Start()
 
             snIsFlashingActive = True
@@ -400,6 +402,10 @@ Public Class Regenerator
 
             snIsMultiThreadsRunning = True
             trdExecute = New System.Threading.Thread(AddressOf AvviaRimozioneReferenzeFilesEsterni)
+            ' The first phase's helper threads switch the check back on in their last lines, so
+            ' they must have ended before it is switched off for this worker.
+            trdFlash.Join() : trdBar.Join()
+            Control.CheckForIllegalCrossThreadCalls = False
             trdExecute.Start()
 
             snIsFlashingActive = True
@@ -583,8 +589,8 @@ Public Class Regenerator
 
                     ' Missing archive numbers are skipped, but their bar slice is still consumed.
                     If System.IO.File.Exists(fifaManager.GamePath & "\Game\" & worker.CurrentBigFile & ".big") Then
-                        ' This label is updated from the worker thread. It works only while the
-                        ' helper threads have cross-thread checks switched off.
+                        ' This label is updated from the worker thread. It works only because
+                        ' btnGo_Click switches cross-thread checks off before it starts this worker.
                         lblDescriptor.Text = "Regenerating BH File for data" & snCounter.ToString & ".big"
                         lblDescriptor.Refresh()
 
